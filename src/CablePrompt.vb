@@ -1,0 +1,12 @@
+Public Class CablePrompt
+
+    Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles Continue_Button.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.Close()
+    End Sub
+    Private Sub Cancel_Button_Click(sender As Object, e As EventArgs) Handles Cancel_Button.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.Close()
+    End Sub
+
+End Class
