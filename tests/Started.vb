@@ -4,7 +4,7 @@ Module Started
     Sub New()
         ' The program joins its project paths to AppDomain.BaseDirectory, which ends with a
         ' separator when the program runs; the test domain that xunit makes under Mono has none.
-        Dim setup = GetType(AppDomain).GetProperty("SetupInformationNoCopy", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(AppDomain.CurrentDomain)
+        Dim setup = GetType(AppDomain).GetProperty("SetupInformationNoCopy", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(AppDomain.CurrentDomain)
         If Not setup.ApplicationBase.EndsWith("/") Then setup.ApplicationBase &= "/"
     End Sub
 

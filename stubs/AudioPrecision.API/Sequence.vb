@@ -4,7 +4,6 @@
 '   Measurement (name); (lower limit) (upper limit); (one reading per channel)[; unchecked]
 ' Each Measurement belongs to the Path above it. A reading that is not a number (such as
 ' "nolock") stands for no signal lock: it fails both limit checks and makes the results HasErrors.
-Imports System.Globalization
 Imports UglyToad.PdfPig.Core
 Imports UglyToad.PdfPig.Content
 Imports UglyToad.PdfPig.Fonts.Standard14Fonts
