@@ -140,8 +140,12 @@ Public Class ISequenceResult
         Return Values(channel) <= UpperLimit
     End Function
 
+    Friend Function PassedOnChannel(channel As Integer) As Boolean
+        Return PassedLowerLimitCheckOnChannel(channel) AndAlso PassedUpperLimitCheckOnChannel(channel)
+    End Function
+
     Friend Function Passed() As Boolean
-        Return Enumerable.Range(0, ChannelCount).All(Function(channel) PassedLowerLimitCheckOnChannel(channel) AndAlso PassedUpperLimitCheckOnChannel(channel))
+        Return Enumerable.Range(0, ChannelCount).All(AddressOf PassedOnChannel)
     End Function
 End Class
 
@@ -167,8 +171,7 @@ Public Class SequenceReport
             For Each measurement In signalPath
                 If Owner.LastRunReported AndAlso Owner.LastRun.Contains(measurement) Then
                     For Each result In measurement.SequenceResults
-                        Dim channels = Enumerable.Range(0, result.ChannelCount).Select(Function(channel) String.Format("Ch{0} {1}", channel + 1,
-                            If(result.PassedLowerLimitCheckOnChannel(channel) AndAlso result.PassedUpperLimitCheckOnChannel(channel), "Passed", "Failed")))
+                        Dim channels = Enumerable.Range(0, result.ChannelCount).Select(Function(channel) String.Format("Ch{0} {1}", channel + 1, If(result.PassedOnChannel(channel), "Passed", "Failed")))
                         top -= 20
                         page.AddText(signalPath.Name & ": " & measurement.Name & ": " & String.Join(", ", channels), 10, New PdfPoint(50, top), font)
                     Next
