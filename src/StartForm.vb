@@ -225,7 +225,7 @@ Public Class StartForm
             ' Scans for the first occurrence, cuts off the piece before it and repeats on the
             ' rest. Example: SplitAtString(" AND ", "A AND B AND C") gives {"A", "B", "C"}.
             ' Without the divider the result is the whole string as one element.
-            For index As Short = 0 To subject.Length - divider.Length - 1
+            For index As Short = 0 To subject.Length - divider.Length
                 If subject.Substring(index, divider.Length) = divider Then
                     index2 += 1
                     ReDim Preserve Output(index2)
@@ -530,6 +530,7 @@ Public Class StartForm
 
                         ' Wipe the failure report
                         Dim FailureNum As Int16 = -1
+                        Erase FailureReport
 
                         ' Wipe the cable failure prescan messages
                         APx.Sequence.Report.Checked = False
@@ -628,13 +629,13 @@ Public Class StartForm
                         ' another on In.
                         Dim AnyFailureReports As Boolean = False
                         ' Generate a list of possible failures, based on the failure report
-                        For Each FailMessage In testname.FailMessages
+                        For Each FailMessage In If(testname.FailMessages, New FailReportStruct() {})
                             Dim CurrentLogic As Boolean = False
                             Dim FirstPass As Boolean = False
                             For Each Reference In FailMessage.TestResults
-                                ' FailureReport is kept from the previous Retry pass. Only a
+                                ' FailureReport is erased at the start of each pass. Only a
                                 ' FailureNum above -1 shows that this pass recorded failures, so
-                                ' this guard stops old entries from being matched.
+                                ' this guard keeps the empty report from being matched.
                                 If FailureNum > -1 Then
 
                                     ' Test for a match.

@@ -41,6 +41,30 @@ Public Class RunTestsTests
     End Sub
 
     <Fact>
+    Sub EachCableCheckIsJudgedOnlyByItsOwnFailuresAndFailLines()
+        ' A control file beside the program replaces the built-in one.
+        Dim controlFile = Path.Combine(Path.GetDirectoryName(GetType(StartForm).Assembly.Location), "control.txt")
+        File.WriteAllLines(controlFile, {
+            "Modules AnalogGenerator", "Name Analog Loopback", "Run analog_loopback.approjx",
+            "RequiresCables True", "CableCheck analog_cable_check.approjx",
+            "Modules DigitalIO", "Name Digital Loopback", "Run digital_loopback.approjx",
+            "RequiresCables True", "CableCheck digital_loopback.approjx",
+            "Fail Digital Loopback: Jitter: 2: Upper MEANS Jitter is too high",
+            "Fail Digital Loopback: Jitter: ANY: Lower MEANS Jitter is too low"})
+        Dim form As StartForm = Nothing
+        Try
+            form = Started.StartForm()
+            ' The first cable check fails both limits on the reference lock, but has no Fail lines
+            ' to report; the second finds only channel 2's jitter above its upper limit.
+            Assert.Equal({"* Jitter is too high."}, Started.RunTests(form, DialogResult.OK, DialogResult.OK))
+            Assert.Equal({"Passed", "Failed"}, {Cell(form, 0, 1), Cell(form, 1, 1)})
+        Finally
+            File.Delete(controlFile)
+            form?.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Sub SkipAtTheCablingPromptSkipsTheSequence()
         Dim form = Started.StartForm()
         Try

@@ -40,13 +40,15 @@ Public Class StartUpTests
             "Fail A: Level: 2: Upper AND B MEANS Both failed",
             "Line break",
             "Fail A: Level OR C: THD: 1: Other MEANS One failed",
+            "Fail D: MEANS Ends with a divider",
             "Colour Blue",
             "",
             "Modules HDMI",
             "Run second.approjx  # the second")
         Dim projects As StartForm.ProjectStruct()
         Using form As New StartForm(), reader As New StreamReader(New MemoryStream(System.Text.Encoding.UTF8.GetBytes(text)))
-            projects = form.ReadControlFile(reader)
+            ' A term that ends with its ":" divider once kept the split from ever ending.
+            Assert.True(Task.Run(Sub() projects = form.ReadControlFile(reader)).Wait(5000))
         End Using
 
         Assert.Equal(2, projects.Length)
@@ -72,6 +74,9 @@ Public Class StartUpTests
         ' Any other fourth field leaves all three kinds of failure on.
         term = either.TestResults(1)
         Assert.Equal(("C", "THD", "1", True, True, True), (term.SignalPath, term.Measurement, term.Channel, term.UpperLimitFail, term.LowerLimitFail, term.Invalid))
+
+        term = first.FailMessages(2).TestResults(0)
+        Assert.Equal(("D", ""), (term.SignalPath, term.Measurement))
 
         Assert.Equal("HDMI", projects(1).Criterion)
         Assert.Equal("second.approjx", projects(1).FileName)
