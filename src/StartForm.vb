@@ -393,7 +393,7 @@ Public Class StartForm
         ' Get the current APx software version
         Dim fullVersion As String = APx.Version.SoftwareVersion()
         Dim fullVersionTokenized() As String = fullVersion.Split(New Char() {"."c})
-        Dim shortVersion As String = String.Format("{0}.{1}", fullVersionTokenized(0), fullVersionTokenized(1)).Substring(0, 3)
+        Dim shortVersion As String = String.Format("{0}.{1}", fullVersionTokenized(0), fullVersionTokenized(1))
 
         ' Set base directory for APx500 TestReports folder
         '   e.g. "C:\Users\[UserName]\Documents"
@@ -541,6 +541,10 @@ Public Class StartForm
                             APx.OpenProject(System.AppDomain.CurrentDomain.BaseDirectory + Pathmod + ProjectFolder + testname.CableCheckProject)
                         Catch
                             MsgBox("Unable to locate project file '" + testname.CableCheckProject + "' in " + System.AppDomain.CurrentDomain.BaseDirectory + Pathmod + ProjectFolder)
+                            RunTestsButton.Enabled = True
+                            ButtonBrowseReportDir.Enabled = True
+                            ExitButton.Enabled = True
+                            statusProgress.Visible = False
                             Exit Sub
                         End Try
                         ' Cleared after the project is loaded, so the prescan run does not produce
@@ -731,6 +735,10 @@ Public Class StartForm
                     APx.OpenProject(System.AppDomain.CurrentDomain.BaseDirectory + Pathmod + ProjectFolder + testname.FileName)
                 Catch
                     MsgBox("Unable to open project file '" + testname.FileName + "' in " + System.AppDomain.CurrentDomain.BaseDirectory + Pathmod + ProjectFolder)
+                    RunTestsButton.Enabled = True
+                    ButtonBrowseReportDir.Enabled = True
+                    ExitButton.Enabled = True
+                    statusProgress.Visible = False
                     Exit Sub
                 End Try
 
@@ -896,6 +904,7 @@ Public Class StartForm
 
         ' Read the control file
         ProjectFiles = ReadControlFile(textStream)
+        textStream.Close()
 
         ' Start List
         Dim newTestList As New List(Of ProjectStruct)
