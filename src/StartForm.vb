@@ -67,7 +67,6 @@ Public Class StartForm
         Dim Output() As ProjectStruct ' Array to hold the output of the function
         ' Builds one ProjectStruct per "Modules" line. The keys that follow fill in that project
         ' until the next "Modules" line. Blank lines and unknown keys are ignored.
-        Dim LineIndex As Short
 
         ' Temporary variables
         Dim ProjectIndex As Int16 = -1
@@ -75,19 +74,18 @@ Public Class StartForm
         Dim LockIndex As Int16 = -1
         Dim Line As String
         Dim CurrentKeyValuePair As KeyValueStruct
-        Dim tmp1() As String
-        Dim tmp2() As String
-        Dim tmp3() As String
-        Dim tmp4 As String
-        Dim tmp5 As String
-        Dim tmp6 As Short
+        Dim ConditionsAndMessage() As String
+        Dim Terms() As String
+        Dim TermFields() As String
+        Dim Conditions As String
+        Dim Term As String
+        Dim TermIndex As Short
 
         ' Loop through the file and read one line at a time
         Do Until InputFile.EndOfStream
 
             ' Read one line from the input file from the normal input folder
             Line = InputFile.ReadLine
-            LineIndex += 1
 
             ' If the line is not blank, process it
             If Line <> "" Then
@@ -138,66 +136,66 @@ Public Class StartForm
                             ReDim Preserve Output(ProjectIndex).FailMessages(FailureIndex)
                             Output(ProjectIndex).FailMessages(FailureIndex).LineBreakAfter = False
                             Output(ProjectIndex).FailMessages(FailureIndex).LogicOp = "OR"
-                            ' tmp1(0) holds the conditions and tmp1(1) holds the message shown to
-                            ' the user.
-                            tmp1 = SplitAtString(" MEANS ", CurrentKeyValuePair.value)
-                            Output(ProjectIndex).FailMessages(FailureIndex).Message = tmp1(1)
-                            tmp4 = tmp1(0)
-                            ReDim tmp2(0)
-                            tmp2(0) = tmp4
+                            ' ConditionsAndMessage(0) holds the conditions and
+                            ' ConditionsAndMessage(1) holds the message shown to the user.
+                            ConditionsAndMessage = SplitAtString(" MEANS ", CurrentKeyValuePair.value)
+                            Output(ProjectIndex).FailMessages(FailureIndex).Message = ConditionsAndMessage(1)
+                            Conditions = ConditionsAndMessage(0)
+                            ReDim Terms(0)
+                            Terms(0) = Conditions
                             ' If a condition holds both " AND " and " OR ", the OR split runs last
                             ' and replaces the AND split, so the whole group is treated as OR.
-                            If tmp4.Contains(" AND ") Then
-                                tmp2 = SplitAtString(" AND ", tmp4)
+                            If Conditions.Contains(" AND ") Then
+                                Terms = SplitAtString(" AND ", Conditions)
                                 Output(ProjectIndex).FailMessages(FailureIndex).LogicOp = "AND"
                             End If
-                            If tmp4.Contains(" OR ") Then
-                                tmp2 = SplitAtString(" OR ", tmp4)
+                            If Conditions.Contains(" OR ") Then
+                                Terms = SplitAtString(" OR ", Conditions)
                                 Output(ProjectIndex).FailMessages(FailureIndex).LogicOp = "OR"
                             End If
 
-                            tmp6 = 0
-                            ReDim Preserve Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp2.Count - 1)
+                            TermIndex = 0
+                            ReDim Preserve Output(ProjectIndex).FailMessages(FailureIndex).TestResults(Terms.Count - 1)
                             ' Each term has the form
                             ' SignalPath[:Measurement[:Channel[:Upper|Lower|Invalid]]], for
                             ' example "Analog Output: Level: 2: Upper". Missing fields stay ANY,
                             ' and all three failure kinds stay enabled.
-                            For Each tmp5 In tmp2
-                                Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).Measurement = "ANY"
-                                Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).Channel = "ANY"
-                                Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).UpperLimitFail = True
-                                Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).LowerLimitFail = True
-                                Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).Invalid = True
-                                If tmp5.Contains(":") Then
-                                    tmp3 = SplitAtString(":", tmp5)
-                                    Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).SignalPath = tmp3(0).Trim
-                                    If tmp3.Count > 1 Then Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).Measurement = tmp3(1).Trim
-                                    If tmp3.Count > 2 Then Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).Channel = tmp3(2).Trim
+                            For Each Term In Terms
+                                Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).Measurement = "ANY"
+                                Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).Channel = "ANY"
+                                Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).UpperLimitFail = True
+                                Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).LowerLimitFail = True
+                                Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).Invalid = True
+                                If Term.Contains(":") Then
+                                    TermFields = SplitAtString(":", Term)
+                                    Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).SignalPath = TermFields(0).Trim
+                                    If TermFields.Count > 1 Then Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).Measurement = TermFields(1).Trim
+                                    If TermFields.Count > 2 Then Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).Channel = TermFields(2).Trim
                                     ' A fourth field narrows the term to one failure kind. Any
                                     ' other text there leaves all three kinds enabled.
-                                    If tmp3.Count > 3 Then
-                                        If tmp3(3).Trim = "Upper" Then
-                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).UpperLimitFail = True
-                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).LowerLimitFail = False
-                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).Invalid = False
+                                    If TermFields.Count > 3 Then
+                                        If TermFields(3).Trim = "Upper" Then
+                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).UpperLimitFail = True
+                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).LowerLimitFail = False
+                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).Invalid = False
                                         End If
-                                        If tmp3(3).Trim = "Lower" Then
-                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).UpperLimitFail = False
-                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).LowerLimitFail = True
-                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).Invalid = False
+                                        If TermFields(3).Trim = "Lower" Then
+                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).UpperLimitFail = False
+                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).LowerLimitFail = True
+                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).Invalid = False
                                         End If
-                                        If tmp3(3).Trim = "Invalid" Then
-                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).UpperLimitFail = False
-                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).LowerLimitFail = False
-                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).Invalid = True
+                                        If TermFields(3).Trim = "Invalid" Then
+                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).UpperLimitFail = False
+                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).LowerLimitFail = False
+                                            Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).Invalid = True
                                         End If
                                     End If
                                 Else
                                     ' A term without ":" names only a signal path and matches any
                                     ' measurement, channel and failure kind on it.
-                                    Output(ProjectIndex).FailMessages(FailureIndex).TestResults(tmp6).SignalPath = tmp5.Trim
+                                    Output(ProjectIndex).FailMessages(FailureIndex).TestResults(TermIndex).SignalPath = Term.Trim
                                 End If
-                                tmp6 = tmp6 + 1
+                                TermIndex = TermIndex + 1
                             Next
                         End If
                     Case "Line"
@@ -219,25 +217,25 @@ Public Class StartForm
     ' Split a string into pieces, using a given substring as a splitter. Removes the substring from the final output.
     Function SplitAtString(ByVal divider As String, ByVal subject As String) As String()
         Dim Output() As String
-        Dim index2 As Short
-        index2 = -1
+        Dim PieceIndex As Short
+        PieceIndex = -1
         While subject.Contains(divider)
             ' Scans for the first occurrence, cuts off the piece before it and repeats on the
             ' rest. Example: SplitAtString(" AND ", "A AND B AND C") gives {"A", "B", "C"}.
             ' Without the divider the result is the whole string as one element.
             For index As Short = 0 To subject.Length - divider.Length
                 If subject.Substring(index, divider.Length) = divider Then
-                    index2 += 1
-                    ReDim Preserve Output(index2)
-                    Output(index2) = subject.Substring(0, index)
+                    PieceIndex += 1
+                    ReDim Preserve Output(PieceIndex)
+                    Output(PieceIndex) = subject.Substring(0, index)
                     subject = subject.Substring(index + divider.Length)
                     Exit For
                 End If
             Next
         End While
-        index2 += 1
-        ReDim Preserve Output(index2)
-        Output(index2) = subject
+        PieceIndex += 1
+        ReDim Preserve Output(PieceIndex)
+        Output(PieceIndex) = subject
 
         SplitAtString = Output
 
@@ -336,10 +334,10 @@ Public Class StartForm
     Function AllModulesPresent(ByVal subject As String) As Boolean
         ' The criterion is a space-separated list, and every entry must be present. Double spaces
         ' give empty entries, which are skipped. An empty criterion is True.
-        Dim tmp1() = subject.Split(" ")
-        For Each tmp2 In tmp1
-            If Not String.IsNullOrWhiteSpace(tmp2) Then
-                If Not ModulePresent(tmp2.Trim) Then
+        Dim ModuleNames() = subject.Split(" ")
+        For Each ModuleName In ModuleNames
+            If Not String.IsNullOrWhiteSpace(ModuleName) Then
+                If Not ModulePresent(ModuleName.Trim) Then
                     AllModulesPresent = False
                     Exit Function
                 End If
