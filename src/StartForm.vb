@@ -493,13 +493,13 @@ Public Class StartForm
 
         ' Run prescans to establish if cables are required, and if so, prompt
         Dim SequenceIndex As Int16 = 0
-        For Each testname As ProjectStruct In ProjectFiles
+        For Each ThisTest As ProjectStruct In ProjectFiles
             ThisSequenceSkipped = False
 
             ' Prompt for Cabling
-            If testname.RequiresCables Then
+            If ThisTest.RequiresCables Then
 
-                CablePrompt.CableInstructions.Text = testname.CablingPrompt
+                CablePrompt.CableInstructions.Text = ThisTest.CablingPrompt
                 ' Buttons stay disabled while the dialogs and the prescan are active. They are
                 ' re-enabled after each sequence and disabled again at the next cabling prompt.
                 RunTestsButton.Enabled = False
@@ -519,9 +519,9 @@ Public Class StartForm
                     Dim RerunCablePrescan As Boolean = True
                     ' Without a CableCheck project, cabling is only prompted for and the main run
                     ' follows directly.
-                    If testname.CableCheckProject = "" Then RerunCablePrescan = False
+                    If ThisTest.CableCheckProject = "" Then RerunCablePrescan = False
 
-                    Dim rString As String
+                    Dim CableMessages As String
 
 
                     While RerunCablePrescan
@@ -532,13 +532,13 @@ Public Class StartForm
 
                         ' Wipe the cable failure prescan messages
                         APx.Sequence.Report.Checked = False
-                        rString = ""
+                        CableMessages = ""
 
                         ' Load the cable prescan project
                         Try
-                            APx.OpenProject(System.AppDomain.CurrentDomain.BaseDirectory + Pathmod + ProjectFolder + testname.CableCheckProject)
+                            APx.OpenProject(System.AppDomain.CurrentDomain.BaseDirectory + Pathmod + ProjectFolder + ThisTest.CableCheckProject)
                         Catch
-                            MsgBox("Unable to locate project file '" + testname.CableCheckProject + "' in " + System.AppDomain.CurrentDomain.BaseDirectory + Pathmod + ProjectFolder)
+                            MsgBox("Unable to locate project file '" + ThisTest.CableCheckProject + "' in " + System.AppDomain.CurrentDomain.BaseDirectory + Pathmod + ProjectFolder)
                             RunTestsButton.Enabled = True
                             ButtonBrowseReportDir.Enabled = True
                             ExitButton.Enabled = True
@@ -552,20 +552,20 @@ Public Class StartForm
 
                         ' Perform robust Lock-Testing. If esxternal equipment is unplugged, the generic API has trouble automatically detecting their lock-stated.
                         ' This runs ahead of the main tests to check for locks to ensure that frequencies and such are locked into the proper setting.
-                        If testname.LockTests IsNot Nothing Then
-                            For Each LockTestSignalPath As String In testname.LockTests
+                        If ThisTest.LockTests IsNot Nothing Then
+                            For Each LockTestSignalPath As String In ThisTest.LockTests
                                 For Each SequenceSigPath As AudioPrecision.API.ISignalPath In APx.Sequence
                                     If (SequenceSigPath.Name = LockTestSignalPath And SequenceSigPath.Checked = True) Then
-                                        Dim tmpBool As Boolean = APx.Sequence.Item(SequenceSigPath.Name).Item("Level and Gain").Checked
+                                        Dim LevelAndGainChecked As Boolean = APx.Sequence.Item(SequenceSigPath.Name).Item("Level and Gain").Checked
                                         APx.Sequence.Item(SequenceSigPath.Name).Item("Level and Gain").Checked = True
-                                        Dim AnyChecks As Boolean = False
+                                        Dim LockFailed As Boolean = False
                                         Try
                                             APx.Sequence.Item(SequenceSigPath.Name).Item("Level and Gain").Run()
-                                            AnyChecks = APx.Sequence.Item(SequenceSigPath.Name).Item("Level and Gain").SequenceResults.HasErrors
+                                            LockFailed = APx.Sequence.Item(SequenceSigPath.Name).Item("Level and Gain").SequenceResults.HasErrors
                                         Catch ex As Exception
-                                            AnyChecks = True
+                                            LockFailed = True
                                         End Try
-                                        If AnyChecks Then
+                                        If LockFailed Then
                                             FailureNum = FailureNum + 1
                                             ReDim Preserve FailureReport(FailureNum)
                                             FailureReport(FailureNum).SignalPath = SequenceSigPath.Name
@@ -582,7 +582,7 @@ Public Class StartForm
                                         ' The measurement's own Checked state is put back whatever
                                         ' the lock result was, so the prescan runs it only if the
                                         ' project had it checked.
-                                        APx.Sequence.Item(SequenceSigPath.Name).Item("Level and Gain").Checked = tmpBool
+                                        APx.Sequence.Item(SequenceSigPath.Name).Item("Level and Gain").Checked = LevelAndGainChecked
                                     End If
                                 Next
                             Next
@@ -592,8 +592,8 @@ Public Class StartForm
                         Dim PerformSelfTest As Boolean = False
                         ' If every signal path was unchecked by failed lock tests, the sequence is
                         ' not run and only the lock failures are judged.
-                        For Each tmp2 As AudioPrecision.API.ISignalPath In APx.Sequence
-                            If tmp2.Checked Then PerformSelfTest = True
+                        For Each SigPath As AudioPrecision.API.ISignalPath In APx.Sequence
+                            If SigPath.Checked Then PerformSelfTest = True
                         Next
                         If PerformSelfTest Then
                             APx.Sequence.Run()
@@ -631,7 +631,7 @@ Public Class StartForm
                         ' another on In.
                         Dim AnyFailureReports As Boolean = False
                         ' Generate a list of possible failures, based on the failure report
-                        For Each FailMessage In If(testname.FailMessages, New FailReportStruct() {})
+                        For Each FailMessage In If(ThisTest.FailMessages, New FailReportStruct() {})
                             Dim CurrentLogic As Boolean = False
                             Dim FirstPass As Boolean = False
                             For Each Reference In FailMessage.TestResults
@@ -675,19 +675,19 @@ Public Class StartForm
                             If CurrentLogic Then
 
                                 ' Apply a newline if it's not the first message
-                                If rString <> "" And Not rString.Contains(FailMessage.Message) Then
-                                    rString = rString + vbCr
+                                If CableMessages <> "" And Not CableMessages.Contains(FailMessage.Message) Then
+                                    CableMessages = CableMessages + vbCr
                                 End If
 
                                 ' Add the message
-                                rString = rString + "* " + FailMessage.Message + "."
+                                CableMessages = CableMessages + "* " + FailMessage.Message + "."
                                 AnyFailureReports = True
                             End If
 
                             ' Apply line break at the end of the message
-                            If FailMessage.LineBreakAfter And rString <> "" Then
-                                If rString.Substring(rString.Length - 1) <> vbCr Then
-                                    rString = rString + vbCr
+                            If FailMessage.LineBreakAfter And CableMessages <> "" Then
+                                If CableMessages.Substring(CableMessages.Length - 1) <> vbCr Then
+                                    CableMessages = CableMessages + vbCr
                                 End If
                             End If
 
@@ -695,21 +695,21 @@ Public Class StartForm
                         If AnyFailureReports Then
 
                             ' Send report and ask if cabling should be checked again.
-                            CableError.Messages.Text = rString
+                            CableError.Messages.Text = CableMessages
                             ' Retry runs the whole prescan again, reopening the project. Cancel
                             ' skips this sequence. OK goes on to the main run despite the reported
                             ' failures.
-                            Dim rAction As DialogResult = CableError.ShowDialog
+                            Dim CableErrorAnswer As DialogResult = CableError.ShowDialog
 
                             ' Loop if user selected Retry.
-                            If rAction = DialogResult.Cancel Then
+                            If CableErrorAnswer = DialogResult.Cancel Then
                                 RerunCablePrescan = False
                                 ThisSequenceSkipped = True
                             End If
-                            If rAction = DialogResult.Retry Then
+                            If CableErrorAnswer = DialogResult.Retry Then
                                 RerunCablePrescan = True
                             End If
-                            If rAction = DialogResult.OK Then
+                            If CableErrorAnswer = DialogResult.OK Then
                                 RerunCablePrescan = False
 
                             End If
@@ -730,9 +730,9 @@ Public Class StartForm
                 statusLabel.ForeColor = Color.Black
                 Me.Refresh()
                 Try
-                    APx.OpenProject(System.AppDomain.CurrentDomain.BaseDirectory + Pathmod + ProjectFolder + testname.FileName)
+                    APx.OpenProject(System.AppDomain.CurrentDomain.BaseDirectory + Pathmod + ProjectFolder + ThisTest.FileName)
                 Catch
-                    MsgBox("Unable to open project file '" + testname.FileName + "' in " + System.AppDomain.CurrentDomain.BaseDirectory + Pathmod + ProjectFolder)
+                    MsgBox("Unable to open project file '" + ThisTest.FileName + "' in " + System.AppDomain.CurrentDomain.BaseDirectory + Pathmod + ProjectFolder)
                     RunTestsButton.Enabled = True
                     ButtonBrowseReportDir.Enabled = True
                     ExitButton.Enabled = True
@@ -764,7 +764,7 @@ Public Class StartForm
                     RerunExport = False
 
 
-                    Dim ReportName As String = Path.Combine(TimestampedReportDirectory, testname.ReportName + ".pdf")
+                    Dim ReportName As String = Path.Combine(TimestampedReportDirectory, ThisTest.ReportName + ".pdf")
                     Try
                         APx.Sequence.Report.ExportPdf(ReportName)
                         ReportSuccess = True
@@ -788,9 +788,9 @@ Public Class StartForm
                     If sigpath.Checked Then
                         If FirstSigPath = "" Then
                             FirstSigPath = sigpath.Name
-                            For Each SeqThing As AudioPrecision.API.ISequenceMeasurement In sigpath
-                                If SeqThing.Checked Then
-                                    If FirstMeasurement = "" Then FirstMeasurement = SeqThing.Name
+                            For Each Measurement As AudioPrecision.API.ISequenceMeasurement In sigpath
+                                If Measurement.Checked Then
+                                    If FirstMeasurement = "" Then FirstMeasurement = Measurement.Name
                                 End If
                             Next
                         End If
