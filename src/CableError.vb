@@ -3,7 +3,7 @@
 ''' </summary>
 Public Class CableError
 
-    Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles Continue_Button.Click
+    Private Sub Continue_Button_Click(sender As Object, e As EventArgs) Handles Continue_Button.Click
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub

@@ -1,6 +1,6 @@
 Public Class CablePrompt
 
-    Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles Continue_Button.Click
+    Private Sub Continue_Button_Click(sender As Object, e As EventArgs) Handles Continue_Button.Click
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub

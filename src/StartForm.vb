@@ -432,7 +432,7 @@ Public Class StartForm
 #Region "Runtime Events"
 
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub StartForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' Set the form title to include the current APx software version
         Dim apxVersion As New System.Version(0, 0, 0, 0)
@@ -467,11 +467,11 @@ Public Class StartForm
 
     End Sub
 
-    Private Sub CancelButton_Click(sender As Object, e As EventArgs) Handles ExitButton.Click
+    Private Sub ExitButton_Click(sender As Object, e As EventArgs) Handles ExitButton.Click
         Me.Close()
     End Sub
 
-    Private Sub ButtonRunTests_Click(sender As Object, e As EventArgs) Handles RunTestsButton.Click
+    Private Sub RunTestsButton_Click(sender As Object, e As EventArgs) Handles RunTestsButton.Click
 
         ' Running Variables
         Dim FailureReport() As FailureStruct
