@@ -449,7 +449,7 @@ Public Class StartForm
             Me.Close()
         End Try
 
-        Dim version As String = String.Format("{0}.{1}", apxVersion.Major.ToString(), apxVersion.Minor.ToString())
+        Dim version As String = String.Format("{0}.{1}", apxVersion.Major, apxVersion.Minor)
         If apxVersion.Revision > 0 Then
             version = version + String.Format(".{0}", apxVersion.Revision)
         End If
@@ -550,7 +550,7 @@ Public Class StartForm
                         APx.Sequence.Report.Checked = False
 
 
-                        ' Perform robust Lock-Testing. If esxternal equipment is unplugged, the generic API has trouble automatically detecting their lock-stated.
+                        ' Perform robust Lock-Testing. If external equipment is unplugged, the generic API has trouble automatically detecting their lock states.
                         ' This runs ahead of the main tests to check for locks to ensure that frequencies and such are locked into the proper setting.
                         If ThisTest.LockTests IsNot Nothing Then
                             For Each LockTestSignalPath As String In ThisTest.LockTests
@@ -887,7 +887,7 @@ Public Class StartForm
 
         ' Find information about the executing assembly
         Dim executingAssembly As Reflection.Assembly = Reflection.Assembly.GetExecutingAssembly()
-        Dim assemblyName As String = executingAssembly.GetName().Name.ToString()
+        Dim assemblyName As String = executingAssembly.GetName().Name
         Dim controlFilePath As String = Path.Combine(Path.GetDirectoryName(executingAssembly.Location), ControlFileName)
         Dim textStream As StreamReader
 
